@@ -66,7 +66,7 @@ Module Hamlog
     End Structure
 
 #End Region
-    Public Declare Function dbf_open Lib "Hamlog50.dll" (ByRef s As String, ByRef d As TDBFh) As Integer
+    Public Declare Function dbf_open Lib "Hamlog50.dll" (<MarshalAs(UnmanagedType.LPStr)> ByRef s As String, ByRef d As TDBFh) As Integer
     Public Declare Sub dbf_close Lib "Hamlog50.dll" (ByRef d As TDBFh)
     Public Declare Function dbf_rcount Lib "Hamlog50.dll" (ByRef d As TDBFh) As Integer
     Public Declare Function dbf_read Lib "Hamlog50.dll" (ByRef d As TDBFh, ByVal n As Integer, ByRef s As String) As Integer

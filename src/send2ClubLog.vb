@@ -94,7 +94,7 @@ Module send2ClubLog
             ' "Dupe" counts as OK.
             If InStr(Str_res, "OK") > 0 Then
 
-                Form1.Label8.ForeColor = Color.Blue
+                Form1.Label9.ForeColor = Color.Blue
                 postData = ""
 
             ElseIf InStr(Str_res, "Dupe") > 0 Then
