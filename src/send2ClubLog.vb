@@ -74,6 +74,7 @@ Module send2ClubLog
                 HttpRes = CType(Http.GetResponse(), HttpWebResponse)
                 ResText = New System.IO.StreamReader(HttpRes.GetResponseStream).ReadToEnd
                 Str_res = ResText.ToString
+                HttpRes.Close()
                 Http = Nothing
                 HttpRes = Nothing
                 ResText = Nothing

@@ -73,6 +73,7 @@ Module send2HRDLOGnet
 
         sr = New StreamReader(myres.GetResponseStream())
         resStr = sr.ReadToEnd()
+        myres.Close()
 
         buf = Replace(resStr, vbCrLf, "")
 

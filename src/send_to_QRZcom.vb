@@ -60,6 +60,7 @@ Module send_to_QRZcom
             postString = reader.ReadToEnd()
 
             strbuf = postString.ToString
+            response.Close()
 
 
             request1 = Nothing

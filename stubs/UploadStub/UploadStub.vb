@@ -52,34 +52,38 @@ Module UploadStub
                 Send(net, 200, "Connection established", Nothing)
                 Using tls As New SslStream(net)
                     tls.AuthenticateAsServer(certificate, False, SslProtocols.Tls12, False)
-                    Dim head = ReadHead(tls)
-                    Dim headers As New Dictionary(Of String, String)(StringComparer.OrdinalIgnoreCase)
-                    For Each line In head.Skip(1)
-                        Dim colon = line.IndexOf(":"c)
-                        If colon > 0 Then headers(line.Substring(0, colon).Trim()) = line.Substring(colon + 1).Trim()
-                    Next
-                    Dim body(-1) As Byte
-                    If headers.ContainsKey("Content-Length") Then body = ReadBytes(tls, CInt(headers("Content-Length")))
-                    Dim request = head(0).Split(" "c)
-                    Dim path = request(1).Split("?"c)(0).ToLowerInvariant()
-                    Dim status = 200
-                    Dim reply As String
-                    If request(0) <> "POST" Then
-                        status = 405
-                        reply = "POST only"
-                    Else
-                        Select Case host & path
-                            Case "clublog.org/realtime.php" : reply = ClubLog(HttpUtility.ParseQueryString(Encoding.UTF8.GetString(body)), status)
-                            Case "robot.hrdlog.net/newentry.aspx" : reply = HRDLOGnet(HttpUtility.ParseQueryString(Encoding.UTF8.GetString(body)))
-                            Case "logbook.qrz.com/api" : reply = QRZcom(HttpUtility.ParseQueryString(Encoding.UTF8.GetString(body)))
-                            Case "www.eqsl.cc/qslcard/importadif.cfm" : reply = EQSLcc(MultipartFile(headers("Content-Type"), Encoding.UTF8.GetString(body)))
-                            Case Else
-                                status = 404
-                                reply = "No such page"
-                        End Select
-                    End If
-                    Console.WriteLine(host & path & " " & status & " " & reply)
-                    Send(tls, status, If(status = 200, "OK", If(status = 400, "Bad Request", If(status = 403, "Forbidden", "Error"))), reply)
+                    ' One request after another on the connection, until the program closes it.
+                    Do
+                        Dim head = ReadHead(tls)
+                        If head Is Nothing Then Exit Do
+                        Dim headers As New Dictionary(Of String, String)(StringComparer.OrdinalIgnoreCase)
+                        For Each line In head.Skip(1)
+                            Dim colon = line.IndexOf(":"c)
+                            If colon > 0 Then headers(line.Substring(0, colon).Trim()) = line.Substring(colon + 1).Trim()
+                        Next
+                        Dim body(-1) As Byte
+                        If headers.ContainsKey("Content-Length") Then body = ReadBytes(tls, CInt(headers("Content-Length")))
+                        Dim request = head(0).Split(" "c)
+                        Dim path = request(1).Split("?"c)(0).ToLowerInvariant()
+                        Dim status = 200
+                        Dim reply As String
+                        If request(0) <> "POST" Then
+                            status = 405
+                            reply = "POST only"
+                        Else
+                            Select Case host & path
+                                Case "clublog.org/realtime.php" : reply = ClubLog(HttpUtility.ParseQueryString(Encoding.UTF8.GetString(body)), status)
+                                Case "robot.hrdlog.net/newentry.aspx" : reply = HRDLOGnet(HttpUtility.ParseQueryString(Encoding.UTF8.GetString(body)))
+                                Case "logbook.qrz.com/api" : reply = QRZcom(HttpUtility.ParseQueryString(Encoding.UTF8.GetString(body)))
+                                Case "www.eqsl.cc/qslcard/importadif.cfm" : reply = EQSLcc(MultipartFile(headers("Content-Type"), Encoding.UTF8.GetString(body)))
+                                Case Else
+                                    status = 404
+                                    reply = "No such page"
+                            End Select
+                        End If
+                        Console.WriteLine(host & path & " " & status & " " & reply)
+                        Send(tls, status, If(status = 200, "OK", If(status = 400, "Bad Request", If(status = 403, "Forbidden", "Error"))), reply)
+                    Loop
                 End Using
             Catch ex As Exception
                 Console.WriteLine(ex.Message)
@@ -198,11 +202,13 @@ Module UploadStub
         Return body.Substring(start, body.IndexOf(vbCrLf & boundary, start) - start)
     End Function
 
-    ' The request or CONNECT line and the header lines, read up to the empty line.
+    ' The request or CONNECT line and the header lines, read up to the empty line; Nothing when the
+    ' connection closes before a request.
     Function ReadHead(stream As Stream) As List(Of String)
         Dim bytes As New List(Of Byte)
         Do
             Dim b = stream.ReadByte()
+            If b < 0 And bytes.Count = 0 Then Return Nothing
             If b < 0 Then Throw New IOException("connection closed")
             bytes.Add(CByte(b))
         Loop Until bytes.Count >= 4 AndAlso bytes(bytes.Count - 1) = 10 AndAlso bytes(bytes.Count - 3) = 10
@@ -223,7 +229,7 @@ Module UploadStub
     Sub Send(stream As Stream, status As Integer, reason As String, body As String)
         Dim text = "HTTP/1.1 " & status & " " & reason & vbCrLf
         If body IsNot Nothing Then
-            text &= "Content-Type: text/plain; charset=utf-8" & vbCrLf & "Content-Length: " & Encoding.UTF8.GetByteCount(body) & vbCrLf & "Connection: close" & vbCrLf & vbCrLf & body
+            text &= "Content-Type: text/plain; charset=utf-8" & vbCrLf & "Content-Length: " & Encoding.UTF8.GetByteCount(body) & vbCrLf & vbCrLf & body
         Else
             text &= vbCrLf
         End If
