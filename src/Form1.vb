@@ -49,22 +49,14 @@ Public Class Form1
     End Sub
 
     Private Sub RadioButton_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles RadioButton1.CheckedChanged, RadioButton2.CheckedChanged, RadioButton3.CheckedChanged, RadioButton4.CheckedChanged, RadioButton5.CheckedChanged
-        If RadioButton1.Checked = True Then
-            QSLMSG_str_Nr = "1"
-            TextBox1.Text = QSLMSG_str_1
-        ElseIf RadioButton2.Checked = True Then
-            QSLMSG_str_Nr = "2"
-            TextBox1.Text = QSLMSG_str_2
-        ElseIf RadioButton3.Checked = True Then
-            QSLMSG_str_Nr = "3"
-            TextBox1.Text = QSLMSG_str_3
-        ElseIf RadioButton4.Checked = True Then
-            QSLMSG_str_Nr = "4"
-            TextBox1.Text = QSLMSG_str_4
-        ElseIf RadioButton5.Checked = True Then
-            QSLMSG_str_Nr = "5"
-            TextBox1.Text = QSLMSG_str_5
-        End If
+        Dim buttons = {RadioButton1, RadioButton2, RadioButton3, RadioButton4, RadioButton5}
+        Dim messages = {QSLMSG_str_1, QSLMSG_str_2, QSLMSG_str_3, QSLMSG_str_4, QSLMSG_str_5}
+        For i = 0 To 4
+            If buttons(i).Checked = True Then
+                QSLMSG_str_Nr = (i + 1).ToString
+                TextBox1.Text = messages(i)
+            End If
+        Next
     End Sub
 
     Private Sub TextBox1_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TextBox1.TextChanged
