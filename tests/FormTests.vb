@@ -73,8 +73,7 @@ Public Class FormTests
     <Fact>
     Sub Form1TimerSendsAnAppendedQsoOnce()
         Dim folder = Settings("end_rec=1")
-        hamlogpath = strPath & "hamlog.txt"
-        File.WriteAllLines(Path.Combine(folder, "hamlog.txt"), {"JA1AAA,24/05/09,12:34U,599,599,7.074,FT8,100110,J"})
+        WriteLog("JA1AAA,24/05/09,12:34U,599,599,7.074,FT8,100110,J")
         ini_write()
         Dim form = NewForm1()
         form.Show()
@@ -95,9 +94,8 @@ Public Class FormTests
 
     <Fact>
     Sub Form1ShowsAnUploadErrorAndKeepsWatching()
-        Dim folder = Settings(EQSLcc)
-        hamlogpath = strPath & "hamlog.txt"
-        File.WriteAllLines(Path.Combine(folder, "hamlog.txt"), {"JA8III,24/06/06,14:00U,599,599,18.100,FT8,0101,J"})
+        Settings(EQSLcc)
+        WriteLog("JA8III,24/06/06,14:00U,599,599,18.100,FT8,0101,J")
         ini_write()
         Dim proxy = Net.WebRequest.DefaultWebProxy
         ' No one listens on port 9, so the eQSL.cc upload fails.

@@ -35,10 +35,15 @@ Module Helpers
         Return lines.Select(Function(l) If(changes.FirstOrDefault(Function(c) c.Split("="c)(0) = l.Split("="c)(0)), l)).ToArray()
     End Function
 
-    ' Writes the QSOs as the log at hamlogpath and reads the newest, as Form1's timer does.
-    Sub ReadNewest(ParamArray qsos As String())
+    ' Writes the QSOs as the log at hamlogpath.
+    Sub WriteLog(ParamArray qsos As String())
         hamlogpath = strPath & "hamlog.txt"
         File.WriteAllLines(hamlogpath.Replace("\", "/"), qsos)
+    End Sub
+
+    ' Writes the QSOs as the log and reads the newest, as Form1's timer does.
+    Sub ReadNewest(ParamArray qsos As String())
+        WriteLog(qsos)
         read_hdb_rec_sub()
         read_hdb()
     End Sub
