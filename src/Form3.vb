@@ -3,7 +3,7 @@ Public Class Form3
         If System.IO.File.Exists(strPath & "send2eQSLcc.ini") = True Then
             ini_read()
             '古いバージョンからアップしたとき posi ファイル削除
-            If (Val(ver) * 100) < (Val(get_ver) * 100) Then
+            If (Val(get_ver) * 100) < (Val(ver) * 100) Then
                 Dim filename As String
                 Dim Finfo As System.IO.FileInfo
 

@@ -50,6 +50,26 @@ Public Class FormTests
     End Sub
 
     <Fact>
+    Sub Form3DeletesForm1PositionOnlyAfterAnOlderVersion()
+        For Each stored In {"0.09", "0.10"}
+            Dim folder = Settings("ver=" & stored)
+            Dim form = NewForm1()
+            form.Show()
+            Dim posi = Path.Combine(folder, "send2eQSLcc_Form1_posi.ini")
+            File.WriteAllText(posi, "Form1_Top=120")
+            Dim editor = send2eQSLcc.My.MyProject.Forms.Form3
+            Try
+                form.QSLMSGToolStripMenuItem.PerformClick()
+                Assert.True(editor.Visible)
+                Assert.Equal(stored = ver, File.Exists(posi))
+            Finally
+                editor.Dispose()
+                form.Dispose()
+            End Try
+        Next
+    End Sub
+
+    <Fact>
     Sub Form1KeepsItsPositionAndSettingsWhenClosed()
         Dim folder = Settings("end_rec=7")
         Dim form = NewForm1()
