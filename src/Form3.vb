@@ -123,28 +123,29 @@ Public Class Form3
 
     Private Sub TextBox1_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TextBox1.TextChanged
         ' Every edit updates the shared value at once, so Back hands unsaved text to Form1; only
-        ' Save writes the messages to disk.
+        ' Save writes the messages to disk. The caret goes to the end only for text that the program
+        ' sets, so the user's typing stays where it is.
         QSLMSG_str_1 = TextBox1.Text
-        TextBox1.Select(TextBox1.Text.Length, 0)
+        If Not TextBox1.Focused Then TextBox1.Select(TextBox1.Text.Length, 0)
     End Sub
 
     Private Sub TextBox2_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TextBox2.TextChanged
         QSLMSG_str_2 = TextBox2.Text
-        TextBox2.Select(TextBox2.Text.Length, 0)
+        If Not TextBox2.Focused Then TextBox2.Select(TextBox2.Text.Length, 0)
     End Sub
 
     Private Sub TextBox3_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TextBox3.TextChanged
         QSLMSG_str_3 = TextBox3.Text
-        TextBox3.Select(TextBox3.Text.Length, 0)
+        If Not TextBox3.Focused Then TextBox3.Select(TextBox3.Text.Length, 0)
     End Sub
 
     Private Sub TextBox4_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TextBox4.TextChanged
         QSLMSG_str_4 = TextBox4.Text
-        TextBox4.Select(TextBox4.Text.Length, 0)
+        If Not TextBox4.Focused Then TextBox4.Select(TextBox4.Text.Length, 0)
     End Sub
 
     Private Sub TextBox5_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TextBox5.TextChanged
         QSLMSG_str_5 = TextBox5.Text
-        TextBox5.Select(TextBox5.Text.Length, 0)
+        If Not TextBox5.Focused Then TextBox5.Select(TextBox5.Text.Length, 0)
     End Sub
 End Class

@@ -141,7 +141,7 @@ Module Hamlog
     Public adif_tmp1 As String
     Public adif_tmp2 As String
     'LOG50のメモリマップ名（"MemMapDbsShare"）を使用して、DBF同時アクセス制御をON/OFFするという意味で、OnOff = True(-1)とすれば、同時アクセス制御をONにします。 
-    Public Declare Function SetDbsShare Lib "Hamlog50.dll" (ByVal i As Long) As Boolean
+    Public Declare Function SetDbsShare Lib "Hamlog50.dll" (ByVal i As Integer) As Boolean
     Private hdb As Hamlog_hdb()
 
     <DllImport("user32.dll")> _
@@ -177,20 +177,18 @@ Module Hamlog
         out_put_flag = 1
         If Trim(tensou_jyogai_mode) <> "" Then
             ' Appending ",AA" makes sure the list always contains a comma, so a single excluded
-            ' mode still goes through the split below. The shared string gets another ",AA" on
-            ' every call.
-            tensou_jyogai_mode = tensou_jyogai_mode & ",AA"
-            If InStr(tensou_jyogai_mode, ",") > 0 Then
+            ' mode still goes through the split below. The setting itself is left as it is.
+            Dim hairetu As String = tensou_jyogai_mode & ",AA"
+            If InStr(hairetu, ",") > 0 Then
                 Dim sArray As String() = {","} '配列を宣言してカンマを代入
                 '配列で区切って変数に代入
-                Dim hairetu As String = tensou_jyogai_mode
                 Dim tensoukinsi_mode As String() = hairetu.Split(sArray, StringSplitOptions.None)
                 fp = tensoukinsi_mode.GetUpperBound(0)
                 Dim i As Integer
                 For i = 0 To fp
-                    ' The match is exact and case-sensitive with no trimming. With "CW, FT8", the
-                    ' entry " FT8" does not match a mode of "FT8".
-                    If tensoukinsi_mode(i) = mode_c Then
+                    ' The match is exact and case-sensitive after spaces around the entry are
+                    ' trimmed. With "CW, FT8", the entry " FT8" matches a mode of "FT8".
+                    If Trim(tensoukinsi_mode(i)) = mode_c Then
                         out_put_flag = 0
                         Exit For
                     End If
@@ -225,7 +223,7 @@ Module Hamlog
             ymd_ay(0) = "20" & ymd_ay(0)
             yy_c = "20"
         End If
-        ' A time ending in "J" is local time and goes through JST_to_UTC. Any other time is taken
+        ' A time ending in "J" is JST and goes through JST_to_UTC. Any other time is taken
         ' as UTC, and only ":" and "U" are stripped, so "12:34U" becomes "1234".
         If Right(hdb_dat(3), 1) = "J" Then
             ymd_jst = hdb_dat(2)
@@ -301,10 +299,9 @@ Module Hamlog
 
         ymd = New System.DateTime(ymd_time(0), ymd_time(1), ymd_time(2), hhmm_time(0), hhmm_time(1), hhmm_time(2))
 
-        ' The DateTime built above has Kind Unspecified, so ToUniversalTime treats it as the PC's
-        ' own time zone, not a fixed offset. On a UTC+9 machine, 2011/11/01 08:30 becomes
+        ' JST is UTC+9 all year, whatever the PC's own time zone. 2011/11/01 08:30 becomes
         ' 2011/10/31 and 2330, so the date can roll back a day.
-        time = ymd.ToUniversalTime()
+        time = ymd.AddHours(-9)
         ymd_utc = Format$(time, "yyyy/MM/dd")
         hhmm_utc = Format$(time, "HHmm")
 

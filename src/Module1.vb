@@ -229,10 +229,8 @@ Module Module1
     ''' </summary>
     Public Sub JA_or_DX_check_sub()
 
-        calls_chk = "FP/N0CALL"
-
-        ' In Like, "#" matches one digit and "*" matches any rest. "FP/N0CALL" matches none of the
-        ' three patterns, so the result is "dx".
+        ' In Like, "#" matches one digit and "*" matches any rest. For example, "FP/N0CALL" matches
+        ' none of the three patterns, so its result is "dx".
         MyCheck = calls_chk Like "7[J-N]#*"
         If MyCheck = True Then MyCheck_fp = MyCheck_fp + 1
 

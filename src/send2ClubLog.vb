@@ -39,16 +39,16 @@ Module send2ClubLog
 
                 Http = CType(WebRequest.Create("https://clublog.org/realtime.php"), HttpWebRequest)
 
-                Dim mailaddressadif = "email=" & Clublog_mailaddress & "&"
-                Dim Passwordadif = "password=" & Clublog_password & "&"
-                Dim Callsignadif = "callsign=" & Clublog_callsign & "&"
+                Dim mailaddressadif = "email=" & WebUtility.UrlEncode(Clublog_mailaddress) & "&"
+                Dim Passwordadif = "password=" & WebUtility.UrlEncode(Clublog_password) & "&"
+                Dim Callsignadif = "callsign=" & WebUtility.UrlEncode(Clublog_callsign) & "&"
                 Dim ClublogAPIKeyadif = "api=" & ClubLog_API_key & "&"
 
                 ' The ADIF length prefix is the character count of the value. For example,
                 ' "N0CALL" gives "<STATION_CALLSIGN:6>N0CALL ".
                 tmp3 = "<STATION_CALLSIGN:" & Len(Clublog_callsign).ToString & ">" & Clublog_callsign & " "
 
-                PostDataADIF = "adif=" & adif_tmp1 & tmp3 & adif_tmp2
+                PostDataADIF = "adif=" & WebUtility.UrlEncode(adif_tmp1 & tmp3 & adif_tmp2)
 
                 ' ポストデータ作成
                 postData = mailaddressadif & Passwordadif & Callsignadif & ClublogAPIKeyadif & _
@@ -59,8 +59,7 @@ Module send2ClubLog
 
                 ' リクエスト設定
                 Http.Method = "POST"
-                ' The field values are joined as they are, without URL encoding. The ASCII step
-                ' above turns any non-ASCII character into "?".
+                ' The field values are URL-encoded above, so the body is plain ASCII.
                 Http.ContentType = "application/x-www-form-urlencoded"
                 ' This must equal the number of bytes written below, or the request fails.
                 Http.ContentLength = PostDataByte.Length

@@ -38,8 +38,8 @@ Module send2HRDLOGnet
         QSOADIF = adif_tmp1 & "<STATION_CALLSIGN:" & Strings.Len(HRDLOGnet_user).ToString & ">" & HRDLOGnet_user & " " & _
                      adif_tmp2
 
-        postdata = "Callsign=" & HRDLOGnet_user & "&Code=" & HRDLOGnet_UploadCode & _
-                     "&App=" & app & "&ADIFData=" & QSOADIF
+        postdata = "Callsign=" & WebUtility.UrlEncode(HRDLOGnet_user) & "&Code=" & WebUtility.UrlEncode(HRDLOGnet_UploadCode) & _
+                     "&App=" & WebUtility.UrlEncode(app) & "&ADIFData=" & WebUtility.UrlEncode(QSOADIF)
 
 
         Dim uri As String = "https://robot.hrdLog.net/NewEntry.aspx"

@@ -26,7 +26,7 @@ Module send2eQSL
     Dim str_adi As String = ""
 
     ''' <summary>
-    ''' This appends the latest record, with the login fields in front, to send_to_eQSLcc.adi, then
+    ''' This writes the latest record, with the login fields in front, to send_to_eQSLcc.adi, then
     ''' uploads that file to eQSL.
     ''' </summary>
     Public Sub send_to_eQSL_sub()
@@ -77,9 +77,9 @@ Module send2eQSL
 
         Dim eoh_eor_app As String = login_id_ADIF & login_password_ADIF & qth_nicknameADIF & " <eoh>"
 
-        ' In Append mode the file keeps every record sent so far, one per line. fileNo20 must not
+        ' In Output mode the file holds only this record, the one uploaded below. fileNo20 must not
         ' already be open elsewhere, or FileOpen fails.
-        FileOpen(fileNo20, fname, OpenMode.Append)
+        FileOpen(fileNo20, fname, OpenMode.Output)
         Test_ADIF = login_id_ADIF & login_password_ADIF & qth_nicknameADIF & last_qso_data_adif
         PrintLine(fileNo20, Test_ADIF)
         FileClose({fileNo20})
@@ -92,8 +92,8 @@ Module send2eQSL
         Dim UrilURI As String = HttpUtility.UrlEncode(Test_ADIF)
         Dim url22 As String = url2 & " " & UrilURI
 
-        ' This uploads the whole appended file, not only this record, with a 30000 ms (30 s)
-        ' timeout and no progress UI. Errors are not caught here and reach the caller.
+        ' This uploads the file, with a 30000 ms (30 s) timeout and no progress UI. Errors are not
+        ' caught here and reach the caller.
         My.Computer.Network.UploadFile(url, url22, login_id, login_password, False, 30000)
 
     End Sub

@@ -9,6 +9,7 @@ Module send_to_QRZcom
         Dim postString As String
         Dim byteArray As Byte()
         Dim postData As String
+        Dim failed As Boolean = False
         Try
             ' Without this, the body is sent at once instead of waiting for a 100-Continue reply.
             ' This setting also applies to the whole process.
@@ -27,7 +28,7 @@ Module send_to_QRZcom
             QRZcomLogbook_last_qso_data_adif = tmp2 & tmp3 & "<EOR>"
 
 
-            PostDataADIF = "ACTION=INSERT" & "&ADIF=" & QRZcomLogbook_last_qso_data_adif & "<eor>"
+            PostDataADIF = "ACTION=INSERT" & "&ADIF=" & WebUtility.UrlEncode(QRZcomLogbook_last_qso_data_adif & "<eor>")
             ' The trailing CRLF is part of the body and is counted in ContentLength.
             postData = "KEY=" & QRZcomLogbook_API_key & "&" & PostDataADIF & vbCrLf
 
@@ -69,14 +70,14 @@ Module send_to_QRZcom
             postData = ""
 
         Catch ex As Exception
-            ' A network or HTTP error message goes through the same STATUS= check below, so it is
-            ' reported only if that text appears in it.
+            ' A network or HTTP error is reported below with its message.
             strbuf = ex.Message
+            failed = True
         End Try
 
 
-        ' Any reply that contains STATUS= shows the dialog and writes the error file.
-        If InStr(strbuf, "STATUS=") > 0 Then
+        ' An error, or any reply that contains STATUS=, shows the dialog and writes the error file.
+        If failed Or InStr(strbuf, "STATUS=") > 0 Then
 
             tmp2 = "QRZ.com Logbook 自動転送に失敗しました。" & vbCrLf
             tmp2 = tmp2 & vbCrLf

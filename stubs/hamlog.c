@@ -49,7 +49,7 @@ static int read_qso(const char *path, int n, char *out, size_t size)
 }
 
 /* Hamlog50.dll */
-int SetDbsShare(long long on)
+int SetDbsShare(int on)
 {
     return 1;
 }

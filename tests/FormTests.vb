@@ -37,11 +37,17 @@ Public Class FormTests
             Assert.True(editor.Visible)
             Assert.Equal("Thanks", editor.TextBox1.Text)
             editor.TextBox1.Text = "Thanks, CU"
+            ' Typed in the middle, one character after another.
+            editor.TextBox1.Focus()
+            editor.TextBox1.Select(6, 0)
+            For Each typed In " fer QSO"
+                editor.TextBox1.SelectedText = typed
+            Next
             editor.BackToolStripMenuItem.PerformClick()
             Assert.False(editor.Visible)
             Assert.True(form.RadioButton1.Checked)
-            Assert.Equal("Thanks, CU", form.TextBox1.Text)
-            Assert.Equal("Thanks, CU", QSLMSG_str)
+            Assert.Equal("Thanks fer QSO, CU", form.TextBox1.Text)
+            Assert.Equal("Thanks fer QSO, CU", QSLMSG_str)
             Assert.Equal("1", QSLMSG_str_Nr)
         Finally
             editor.Dispose()

@@ -26,10 +26,14 @@ Public Class LogTests
     <Fact>
     Sub NewestQsoIsReadIntoLabel4AndTheAdifRecord()
         Settings()
-        ' A J time is Japan's and becomes UTC (the tests run under TZ=Asia/Tokyo).
+        ' A J time is Japan's and becomes UTC, whatever the machine's time zone.
         ReadNewest("JA1AAA,24/05/09,12:34U,599,599,7.074,FT8,100110,J", "JA2BBB,11/11/01,08:30J,59,57,14.200,SSB,2001,J")
         Assert.Equal("JA2BBB,20111031,2330,14.200,SSB", MainForm().Label4.Text)
         Assert.Equal("<CALL:6>JA2BBB <QSO_DATE:8>20111031 <TIME_ON:4>2330 <BAND:3>20m <FREQ:6>14.200 <MODE:3>SSB <RST_SENT:2>59 <RST_RCVD:2>57 <EOR>", send2eQSL.last_qso_data_adif)
+        ' The call read is checked as it is.
+        MyCheck_fp = 0
+        JA_or_DX_check_sub()
+        Assert.Equal("ja", dx_ja_str)
         ' A U time is kept; a frequency outside every band leaves BAND and FREQ empty.
         ReadNewest("JA1AAA,24/05/09,12:34U,599,599,7.074,FT8,100110,J", "JA3CCC,99/12/31,23:59U,599,599,2.5,CW,2501,J", "")
         Assert.Equal("JA3CCC,19991231,2359,2.5,CW", MainForm().Label4.Text)

@@ -6,11 +6,11 @@ Imports send2eQSLcc
 Public Class UploadTests
 
     <Fact>
-    Sub EQslccGetsTheWholeFileAndKeepsEachQsoOnce()
+    Sub EQslccGetsOnlyTheNewestRecord()
         Dim folder = Settings(EQSLcc)
         ReadNewest("JA6FFF,24/06/03,11:00U,599,599,7.041,CW,4001,J")
         ReadNewest("JA6FFF,24/06/03,11:00U,599,599,7.041,CW,4001,J", "JA6GGG,24/06/03,11:05U,599,599,7.041,CW,4001,J")
-        Assert.Equal(2, File.ReadAllLines(Path.Combine(folder, "send_to_eQSLcc.adi")).Length)
+        Assert.Contains("<CALL:6>JA6GGG ", Assert.Single(File.ReadAllLines(Path.Combine(folder, "send_to_eQSLcc.adi"))))
         Dim kept = Held("eqsl")
         Assert.Contains("<EQSL_USER:6>JA1XYZ<EQSL_PSWD:9>eqsl-pass<APP_EQSL_QTH_NICKNAME:4>Home<CALL:6>JA6FFF ", kept)
         Assert.Single(kept.Split(CChar(vbLf)), Function(l) l.Contains("JA6FFF"))
@@ -19,10 +19,12 @@ Public Class UploadTests
 
     <Fact>
     Sub HRDLOGnetShowsOkOnlyForAnInsertReply()
-        Settings(HRDLOGnet)
+        Settings(HRDLOGnet.Concat({"eQScc_QSLMSG=Yes"}).ToArray())
+        QSLMSG_str = "Tnx & 73 +GL"
         ReadNewest("JA9JJJ,24/06/07,15:00U,599,599,14.074,FT8,2701,J")
         Assert.Equal("OK", MainForm().Label8.Text)
         Assert.Contains("<CALL:6>JA9JJJ <QSO_DATE:8>20240607 <TIME_ON:4>1500 <BAND:3>20m ", Held("hrdlog"))
+        Assert.Contains("<QSLMSG:12>Tnx & 73 +GL<EOR>", Held("hrdlog"))
         Assert.Contains("<STATION_CALLSIGN:6>JA1XYZ ", Held("hrdlog"))
         Settings(Changed(HRDLOGnet, "HRDLOGnet_UploadCode=wrong"))
         ReadNewest("JA9KKK,24/06/07,15:05U,599,599,14.074,FT8,2701,J")
@@ -33,13 +35,15 @@ Public Class UploadTests
 
     <Fact>
     Sub ClubLogTellsOkDupeWrongPasswordAndMissingFieldApart()
-        Settings(ClubLog)
+        Settings(ClubLog.Concat({"eQScc_QSLMSG=Yes"}).ToArray())
+        QSLMSG_str = "Tnx & 73 +GL"
         MainForm().Label8.ForeColor = Color.Black
         ReadNewest("JA7GGG,24/06/04,12:00U,599,599,50.313,FT8,0701,J")
         Assert.Equal("OK", MainForm().Label9.Text)
         Assert.Equal(Color.Blue, MainForm().Label9.ForeColor)
         Assert.Equal(Color.Black, MainForm().Label8.ForeColor)
         Assert.Contains("<CALL:6>JA7GGG <QSO_DATE:8>20240604 <TIME_ON:4>1200 <BAND:2>6m ", Held("clublog"))
+        Assert.Contains("<QSLMSG:12>Tnx & 73 +GL<EOR>", Held("clublog"))
         ReadNewest("JA7GGG,24/06/04,12:00U,599,599,50.313,FT8,0701,J")
         Assert.Equal("Dupe", MainForm().Label9.Text)
         Settings(Changed(ClubLog, "ClubLog_password=wrong"))
@@ -62,6 +66,16 @@ Public Class UploadTests
         Assert.Equal(1, ClosingDialogs(Sub() ReadNewest("JA0MMM,24/06/08,16:05U,599,599,28.074,FT8,0901,J")))
         Assert.Contains("STATUS=", File.ReadAllText(Path.Combine(strPath.TrimEnd("\"c), "QRZcomLogbook_error.txt")))
         Assert.DoesNotContain("JA0MMM", Held("qrz"))
+        ' A network failure is reported too: no one listens on port 9.
+        Dim proxy = Net.WebRequest.DefaultWebProxy
+        Net.WebRequest.DefaultWebProxy = New Net.WebProxy("http://127.0.0.1:9")
+        Settings(QRZcom)
+        Try
+            Assert.Equal(1, ClosingDialogs(Sub() ReadNewest("JA0NNN,24/06/08,16:10U,599,599,28.074,FT8,0901,J")))
+        Finally
+            Net.WebRequest.DefaultWebProxy = proxy
+        End Try
+        Assert.True(File.Exists(Path.Combine(strPath.TrimEnd("\"c), "QRZcomLogbook_error.txt")))
     End Sub
 
 End Class
