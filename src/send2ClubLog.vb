@@ -121,6 +121,12 @@ Module send2ClubLog
                 Form1.Label9.Text = "Int. err"
                 Form1.Label9.ForeColor = Color.Red
 
+            Else
+                ' A network failure or any other error, so an earlier "OK" is not left showing.
+
+                Form1.Label9.Text = "error"
+                Form1.Label9.ForeColor = Color.Red
+
             End If
 
         Catch ex2 As Exception

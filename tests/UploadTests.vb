@@ -54,6 +54,18 @@ Public Class UploadTests
         Assert.Equal("Rej", MainForm().Label9.Text)
         Assert.Equal(Color.Red, MainForm().Label9.ForeColor)
         Assert.DoesNotContain("JA7HHH", Held("clublog"))
+        ' A network failure after an OK shows error: no one listens on port 9.
+        Settings(ClubLog)
+        ReadNewest("JA7III,24/06/04,12:20U,599,599,50.313,FT8,0701,J")
+        Assert.Equal("OK", MainForm().Label9.Text)
+        Dim proxy = Net.WebRequest.DefaultWebProxy
+        Net.WebRequest.DefaultWebProxy = New Net.WebProxy("http://127.0.0.1:9")
+        Try
+            ReadNewest("JA7JJJ,24/06/04,12:30U,599,599,50.313,FT8,0701,J")
+        Finally
+            Net.WebRequest.DefaultWebProxy = proxy
+        End Try
+        Assert.Equal("error", MainForm().Label9.Text)
     End Sub
 
     <Fact>
