@@ -123,17 +123,14 @@ Public Class FormTests
         Settings(EQSLcc)
         WriteLog("JA8III,24/06/06,14:00U,599,599,18.100,FT8,0101,J")
         ini_write()
-        Dim proxy = Net.WebRequest.DefaultWebProxy
-        ' No one listens on port 9, so the eQSL.cc upload fails.
-        Net.WebRequest.DefaultWebProxy = New Net.WebProxy("http://127.0.0.1:9")
         Dim form = NewForm1()
         Try
             form.Show()
-            Assert.Equal(1, ClosingDialogs(Sub() Pump(10, Function() form.Label4.Text <> "")))
+            ' The eQSL.cc upload fails.
+            Offline(Sub() Assert.Equal(1, ClosingDialogs(Sub() Pump(10, Function() form.Label4.Text <> ""))))
             Assert.Equal("1", GetIni("Config", "end_rec", "", strPath & "send2eQSLcc.ini"))
             Assert.True(form.Timer1.Enabled)
         Finally
-            Net.WebRequest.DefaultWebProxy = proxy
             form.Dispose()
         End Try
     End Sub

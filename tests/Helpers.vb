@@ -80,6 +80,18 @@ Module Helpers
         Return closed
     End Function
 
+    ' Runs action with the network down: the uploads go through a proxy on port 9, where no one
+    ' listens.
+    Sub Offline(action As Action)
+        Dim proxy = Net.WebRequest.DefaultWebProxy
+        Net.WebRequest.DefaultWebProxy = New Net.WebProxy("http://127.0.0.1:9")
+        Try
+            action()
+        Finally
+            Net.WebRequest.DefaultWebProxy = proxy
+        End Try
+    End Sub
+
     ' Lets the message loop run, with Form1's timer, until done or the seconds pass.
     Sub Pump(seconds As Double, Optional done As Func(Of Boolean) = Nothing)
         Dim until = Now.AddSeconds(seconds)

@@ -54,17 +54,11 @@ Public Class UploadTests
         Assert.Equal("Rej", MainForm().Label9.Text)
         Assert.Equal(Color.Red, MainForm().Label9.ForeColor)
         Assert.DoesNotContain("JA7HHH", Held("clublog"))
-        ' A network failure after an OK shows error: no one listens on port 9.
+        ' A network failure after an OK shows error.
         Settings(ClubLog)
         ReadNewest("JA7III,24/06/04,12:20U,599,599,50.313,FT8,0701,J")
         Assert.Equal("OK", MainForm().Label9.Text)
-        Dim proxy = Net.WebRequest.DefaultWebProxy
-        Net.WebRequest.DefaultWebProxy = New Net.WebProxy("http://127.0.0.1:9")
-        Try
-            ReadNewest("JA7JJJ,24/06/04,12:30U,599,599,50.313,FT8,0701,J")
-        Finally
-            Net.WebRequest.DefaultWebProxy = proxy
-        End Try
+        Offline(Sub() ReadNewest("JA7JJJ,24/06/04,12:30U,599,599,50.313,FT8,0701,J"))
         Assert.Equal("error", MainForm().Label9.Text)
     End Sub
 
@@ -78,15 +72,9 @@ Public Class UploadTests
         Assert.Equal(1, ClosingDialogs(Sub() ReadNewest("JA0MMM,24/06/08,16:05U,599,599,28.074,FT8,0901,J")))
         Assert.Contains("STATUS=", File.ReadAllText(Path.Combine(strPath.TrimEnd("\"c), "QRZcomLogbook_error.txt")))
         Assert.DoesNotContain("JA0MMM", Held("qrz"))
-        ' A network failure is reported too: no one listens on port 9.
-        Dim proxy = Net.WebRequest.DefaultWebProxy
-        Net.WebRequest.DefaultWebProxy = New Net.WebProxy("http://127.0.0.1:9")
+        ' A network failure is reported too.
         Settings(QRZcom)
-        Try
-            Assert.Equal(1, ClosingDialogs(Sub() ReadNewest("JA0NNN,24/06/08,16:10U,599,599,28.074,FT8,0901,J")))
-        Finally
-            Net.WebRequest.DefaultWebProxy = proxy
-        End Try
+        Assert.Equal(1, ClosingDialogs(Sub() Offline(Sub() ReadNewest("JA0NNN,24/06/08,16:10U,599,599,28.074,FT8,0901,J"))))
         Assert.True(File.Exists(Path.Combine(strPath.TrimEnd("\"c), "QRZcomLogbook_error.txt")))
     End Sub
 
