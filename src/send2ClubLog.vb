@@ -72,7 +72,7 @@ Module send2ClubLog
                 ' リクエスト
                 HttpRes = CType(Http.GetResponse(), HttpWebResponse)
                 ResText = New System.IO.StreamReader(HttpRes.GetResponseStream).ReadToEnd
-                Str_res = ResText.ToString
+                Str_res = ResText
                 HttpRes.Close()
                 Http = Nothing
                 HttpRes = Nothing

@@ -60,7 +60,7 @@ Module send_to_QRZcom
             Dim reader As New System.IO.StreamReader(dataStream1)
             postString = reader.ReadToEnd()
 
-            strbuf = postString.ToString
+            strbuf = postString
             response.Close()
 
 
@@ -81,7 +81,7 @@ Module send_to_QRZcom
 
             tmp2 = "QRZ.com Logbook 自動転送に失敗しました。" & vbCrLf
             tmp2 = tmp2 & vbCrLf
-            tmp2 = tmp2 & strbuf.ToString & vbCrLf
+            tmp2 = tmp2 & strbuf & vbCrLf
             tmp2 = tmp2 & vbCrLf
             tmp2 = tmp2 & strPath & "QRZcomLogbook_error.txt　を" & vbCrLf
             tmp2 = tmp2 & "メールで developer@mail.example 宛に連絡下さい。" & vbCrLf
@@ -92,7 +92,7 @@ Module send_to_QRZcom
             ' kept.
             FileOpen(fileNo13, strPath & "QRZcomLogbook_error.txt", OpenMode.Output)
             PrintLine(fileNo13, "メールで developer@mail.example 宛に連絡下さい。")
-            PrintLine(fileNo13, strbuf.ToString)
+            PrintLine(fileNo13, strbuf)
             FileClose(fileNo13)
 
         End If
