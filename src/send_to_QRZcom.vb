@@ -16,7 +16,7 @@ Module send_to_QRZcom
             ServicePointManager.Expect100Continue = False
             ServicePointManager.SecurityProtocol = ServicePointManager.SecurityProtocol Or SecurityProtocolType.Tls12
             ' Create a request using a URL that can receive a post. 
-            Dim request1 As System.Net.HttpWebRequest = CType(System.Net.HttpWebRequest.Create("https://logbook.qrz.com/api"), System.Net.HttpWebRequest)
+            Dim request As System.Net.HttpWebRequest = CType(System.Net.HttpWebRequest.Create("https://logbook.qrz.com/api"), System.Net.HttpWebRequest)
 
             ' パラメータを設定します。(ADIF形式の場合)
             tmp2 = adif_tmp1 & RST_SENT_a & RST_RCVD_a
@@ -38,33 +38,33 @@ Module send_to_QRZcom
 
             byteArray = System.Text.Encoding.ASCII.GetBytes(postData)
 
-            request1.Method = "POST"
-            request1.ContentType = "application/x-www-form-urlencoded"
+            request.Method = "POST"
+            request.ContentType = "application/x-www-form-urlencoded"
             ' The body is ASCII-encoded, so every character is one byte and any non-ASCII
             ' character is sent as "?".
-            request1.ContentLength = byteArray.Length
+            request.ContentLength = byteArray.Length
 
 
             ' POSTデータを送信するためのStreamを取得します。 
-            Using newStream As System.IO.Stream = request1.GetRequestStream()
+            Using newStream As System.IO.Stream = request.GetRequestStream()
                 newStream.Write(byteArray, 0, byteArray.Length)
                 ' Close the Stream object.
             End Using
 
             ' レスポンスを受信する
-            Dim response As System.Net.HttpWebResponse = CType(request1.GetResponse(), System.Net.HttpWebResponse)
+            Dim response As System.Net.HttpWebResponse = CType(request.GetResponse(), System.Net.HttpWebResponse)
 
             ' Get the stream containing content returned by the server.
-            Dim dataStream1 As System.IO.Stream = response.GetResponseStream()
+            Dim dataStream As System.IO.Stream = response.GetResponseStream()
 
-            Dim reader As New System.IO.StreamReader(dataStream1)
+            Dim reader As New System.IO.StreamReader(dataStream)
             postString = reader.ReadToEnd()
 
             strbuf = postString
             response.Close()
 
 
-            request1 = Nothing
+            request = Nothing
             response = Nothing
             postString = Nothing
             postData = ""
