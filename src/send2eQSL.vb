@@ -62,7 +62,7 @@ Module send2eQSL
         '	自分のPCのbrowserでLogインしてImportButton押すとその時発生するポストだけを解析すると翻訳出来る。
 
         Const url2 As String = "https://www.eqsl.cc/qslcard/importADIF.cfm?ADIFData=upload "
-        Dim Test_ADIF As String
+        Dim upload_ADIF As String
         Dim fname = strPath & "send_to_eQSLcc.adi"
 
         Dim len_login_id As Integer = Len(login_id)
@@ -80,21 +80,20 @@ Module send2eQSL
         ' In Output mode the file holds only this record, the one uploaded below. fileNo20 must not
         ' already be open elsewhere, or FileOpen fails.
         FileOpen(fileNo20, fname, OpenMode.Output)
-        Test_ADIF = login_id_ADIF & login_password_ADIF & qth_nicknameADIF & last_qso_data_adif
-        PrintLine(fileNo20, Test_ADIF)
+        upload_ADIF = login_id_ADIF & login_password_ADIF & qth_nicknameADIF & last_qso_data_adif
+        PrintLine(fileNo20, upload_ADIF)
         FileClose({fileNo20})
 
 
         ' 今回処理した最後の１件を送る。
 
-        Dim url = fname
         ' The record is URL-encoded so that spaces, "<" and ">" stay intact in the query string.
-        Dim UrilURI As String = HttpUtility.UrlEncode(Test_ADIF)
-        Dim url22 As String = url2 & " " & UrilURI
+        Dim encoded_ADIF As String = HttpUtility.UrlEncode(upload_ADIF)
+        Dim upload_url As String = url2 & " " & encoded_ADIF
 
         ' This uploads the file, with a 30000 ms (30 s) timeout and no progress UI. Errors are not
         ' caught here and reach the caller.
-        My.Computer.Network.UploadFile(url, url22, login_id, login_password, False, 30000)
+        My.Computer.Network.UploadFile(fname, upload_url, login_id, login_password, False, 30000)
 
     End Sub
 
