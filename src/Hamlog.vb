@@ -167,8 +167,7 @@ Module Hamlog
         For j = 1 To 16
             ' The size passed here matches the 1000-character capacity of readbuffer.
             Call THWVB_ReadBuffer(readbuffer, 1000, Th1, j)
-            tmp = readbuffer.ToString
-            hdb_dat(j) = tmp
+            hdb_dat(j) = readbuffer.ToString
         Next j
         Calls_c = hdb_dat(1)
         calls_chk = hdb_dat(1)
