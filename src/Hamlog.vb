@@ -372,41 +372,41 @@ Module Hamlog
     End Sub
     '-----------------------------------------------------------
     Public Sub freq_to_band()
-        Dim hairetu As Double
+        Dim freq_mhz As Double
         ' Val reads the leading number with "." as the decimal point whatever the culture. "7.074"
         ' gives 7.074, which maps to 40m. Values in the gaps between ranges, such as 2.5 or 146.5,
         ' fall through to the empty band.
-        hairetu = Val(freq_c)
+        freq_mhz = Val(freq_c)
 
-        If hairetu >= 1 And hairetu <= 2 Then
+        If freq_mhz >= 1 And freq_mhz <= 2 Then
             band_c = "160m"
-        ElseIf hairetu >= 3 And hairetu <= 4 Then
+        ElseIf freq_mhz >= 3 And freq_mhz <= 4 Then
             band_c = "80m"
-        ElseIf hairetu >= 7 And hairetu <= 8 Then
+        ElseIf freq_mhz >= 7 And freq_mhz <= 8 Then
             band_c = "40m"
-        ElseIf hairetu >= 10 And hairetu <= 11 Then
+        ElseIf freq_mhz >= 10 And freq_mhz <= 11 Then
             band_c = "30m"
-        ElseIf hairetu >= 14 And hairetu <= 15 Then
+        ElseIf freq_mhz >= 14 And freq_mhz <= 15 Then
             band_c = "20m"
-        ElseIf hairetu >= 18 And hairetu <= 19 Then
+        ElseIf freq_mhz >= 18 And freq_mhz <= 19 Then
             band_c = "17m"
-        ElseIf hairetu >= 21 And hairetu <= 22 Then    ' 2 -> 22 2019/5/7
+        ElseIf freq_mhz >= 21 And freq_mhz <= 22 Then    ' 2 -> 22 2019/5/7
             band_c = "15m"
-        ElseIf hairetu >= 24 And hairetu <= 25 Then
+        ElseIf freq_mhz >= 24 And freq_mhz <= 25 Then
             band_c = "12m"
-        ElseIf hairetu >= 28 And hairetu <= 30 Then
+        ElseIf freq_mhz >= 28 And freq_mhz <= 30 Then
             band_c = "10m"
-        ElseIf hairetu >= 50 And hairetu <= 54 Then
+        ElseIf freq_mhz >= 50 And freq_mhz <= 54 Then
             band_c = "6m"
-        ElseIf hairetu >= 144 And hairetu <= 146 Then
+        ElseIf freq_mhz >= 144 And freq_mhz <= 146 Then
             band_c = "2m"
-        ElseIf hairetu >= 430 And hairetu <= 440 Then
+        ElseIf freq_mhz >= 430 And freq_mhz <= 440 Then
             band_c = "70cm"
-        ElseIf hairetu >= 1200 And hairetu <= 1300 Then
+        ElseIf freq_mhz >= 1200 And freq_mhz <= 1300 Then
             band_c = "23cm"
-        ElseIf hairetu >= 2300 And hairetu <= 2450 Then
+        ElseIf freq_mhz >= 2300 And freq_mhz <= 2450 Then
             band_c = "13cm"
-        ElseIf hairetu >= 5600 And hairetu <= 5850 Then
+        ElseIf freq_mhz >= 5600 And freq_mhz <= 5850 Then
             band_c = "6cm"
         Else
             band_c = ""
