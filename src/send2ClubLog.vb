@@ -21,8 +21,6 @@ Module send2ClubLog
     ''' </summary>
     Sub send_to_ClubLog_sub()
 
-        Const ClubLog_API_key As String = "YOUR_CLUBLOG_API_KEY"
-
         Dim Str_res As String
         Dim PostDataByte() As Byte
         Dim Http As System.Net.HttpWebRequest
@@ -42,7 +40,7 @@ Module send2ClubLog
                 Dim mailaddressadif = "email=" & WebUtility.UrlEncode(Clublog_mailaddress) & "&"
                 Dim Passwordadif = "password=" & WebUtility.UrlEncode(Clublog_password) & "&"
                 Dim Callsignadif = "callsign=" & WebUtility.UrlEncode(Clublog_callsign) & "&"
-                Dim ClublogAPIKeyadif = "api=" & ClubLog_API_key & "&"
+                Dim ClublogAPIKeyadif = "api=" & Clublog_API_key & "&"
 
                 ' The ADIF length prefix is the character count of the value. For example,
                 ' "N0CALL" gives "<STATION_CALLSIGN:6>N0CALL ".
