@@ -59,7 +59,7 @@ Module send2HRDLOGnet
         webReq.CookieContainer = cc
         webReq.ContentType = "application/x-www-form-urlencoded"
         webReq.Referer = uri
-        webReq.UserAgent = "send2eQSLcc ver " & ver
+        webReq.UserAgent = app
         ' The content length must be the UTF-8 byte count, not the string length, because
         ' non-ASCII text takes more than one byte.
         webReq.ContentLength = data.Length
